@@ -213,6 +213,7 @@ Public Class mFrmSK0305
         gint締日 = gobjSystm.mudtSYSTM(0).mintSIME
         gstrSysADDR = gobjSystm.mudtSYSTM(0).mstrADDR1.Trim + gobjSystm.mudtSYSTM(0).mstrADDR2.Trim
         gstrSysNM = gobjSystm.mudtSYSTM(0).mstrNM
+        gstrName = gstrSysNM
         gstrSysTel = gobjSystm.mudtSYSTM(0).mstrTEL
 
         '得意先情報その他情報取得
@@ -348,6 +349,7 @@ Public Class mFrmSK0305
 
             'コントロールフッダパネルの表示
             .CntFP.mcntFP_Init()
+            gcntFP = .CntFP
 
             .CntFP.mcntFPintF_FUNC(0) = True
             .CntFP.mcntFPintF_FUNC(1) = True
@@ -449,6 +451,8 @@ Public Class mFrmSK0305
             ' application.
             .ShowDialog()
 
+            ' Mono ignores Close on a disabled form, so the host is enabled before it closes.
+            Me.Enabled = True
             Call Me.Close()
 
         End With
