@@ -1,8 +1,6 @@
 Option Strict On
 Option Explicit On
 
-Imports System.Data.OracleClient
-
 ' SHELL (issue "Range entry screen" fills it): compile-only members the first commit uses.
 Public Class Frmプリント範囲
     Inherits Form

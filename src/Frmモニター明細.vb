@@ -1,8 +1,6 @@
 Option Strict On
 Option Explicit On
 
-Imports System.Data.OracleClient
-
 ' SHELL (issue "Data fetch" fills it): compile-only members the first commit uses.
 Public Class Frmモニター明細
     Inherits Form

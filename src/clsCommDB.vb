@@ -1,10 +1,6 @@
 Option Strict On
 Option Explicit On
 
-Imports System.IO
-Imports System.Text
-Imports System.Data.OracleClient
-
 '*******************************
 '   共通処理（初期設定・DB接続・メッセージ・CSV書出）
 '*******************************

@@ -1,8 +1,6 @@
 Option Strict On
 Option Explicit On
 
-Imports System.Data.OracleClient
-
 '*******************************
 '   マスタクラス（店舗・部門・担当者・得意先 は接続だけを持つ）
 '*******************************

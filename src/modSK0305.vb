@@ -1,8 +1,6 @@
 Option Strict On
 Option Explicit On
 
-Imports System.Data.OracleClient
-
 '*******************************
 '   共通定義（定数・構造体・グローバル変数・名称取得）
 '*******************************

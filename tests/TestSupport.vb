@@ -1,4 +1,3 @@
-Imports System.Data.OracleClient
 
 ' Shared test helpers: the test database, the settings file and a run of the whole program in this
 ' process with a scenario played on the range screen.
