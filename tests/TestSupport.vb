@@ -58,7 +58,9 @@ Public Module TestSupport
     Public Sub WriteIni(ByVal ParamArray changes() As String)
         Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
         Dim doc As New Xml.XmlDocument
-        doc.Load(New StreamReader(Path.Combine(Application.StartupPath, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), enc))
+        Using r As New StreamReader(Path.Combine(Application.StartupPath, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), enc)
+            doc.Load(r)
+        End Using
         doc.DocumentElement("Xmlオラクル").InnerText = CONNECT
         For i As Integer = 0 To changes.Length - 1 Step 2
             doc.DocumentElement(changes(i)).InnerText = changes(i + 1)
