@@ -11,7 +11,7 @@ Public Class clsMaster
     ''' <summary>
     ''' Runs a SELECT with its parameters (name, value pairs) and returns the rows.
     ''' </summary>
-    Protected Function fncSelect(ByVal strSQL As String, ByVal ParamArray objPara() As Object) As DataTable
+    Public Function fncSelect(ByVal strSQL As String, ByVal ParamArray objPara() As Object) As DataTable
         Dim dtb As New DataTable
         Dim cmd As New OracleCommand(strSQL, mcnnMate)
         For intI As Integer = 0 To objPara.Length - 1 Step 2
@@ -19,6 +19,17 @@ Public Class clsMaster
         Next
         Call New OracleDataAdapter(cmd).Fill(dtb)
         Return dtb
+    End Function
+
+    ''' <summary>
+    ''' Name of a code in a master table of the company; "" when there is none.
+    ''' </summary>
+    Public Function fncName_Get(ByVal strTable As String, ByVal lngCd As Long) As String
+        Dim dtb As DataTable = fncSelect("SELECT NM FROM " & strTable & " WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", gintIni会社, "CD", lngCd)
+        If dtb.Rows.Count = 0 Then
+            Return ""
+        End If
+        Return dtb.Rows(0)("NM").ToString.TrimEnd
     End Function
 End Class
 

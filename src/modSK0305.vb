@@ -205,46 +205,28 @@ Public Module modSK0305
 #End Region
 
 #Region " 名称取得 "
-    ''' <summary>
-    ''' Reads one name from a master by company and code; "" when there is none.
-    ''' </summary>
-    Private Function fncName_Get(ByVal strTable As String, ByVal lngCd As Long) As String
-        Dim dtb As New DataTable
-        Dim cmd As New OracleCommand("SELECT NM FROM " & strTable & " WHERE KAISYA = :KAISYA AND CD = :CD", gobjCommDB.mcnnMate)
-        cmd.Parameters.AddWithValue("KAISYA", gintIni会社)
-        cmd.Parameters.AddWithValue("CD", lngCd)
-        Call New OracleDataAdapter(cmd).Fill(dtb)
-        If dtb.Rows.Count = 0 Then
-            Return ""
-        End If
-        Return dtb.Rows(0)("NM").ToString.TrimEnd
-    End Function
-
     Public Function FncTenpo_Nm_Get(ByVal intCd As Integer) As String
-        Return fncName_Get("TENPO", intCd)
+        Return gobjTenpo.fncName_Get("TENPO", intCd)
     End Function
 
     '仕入先（帳合先も同じ）
     Public Function fncSIIRE_Nm_Get(ByVal intCd As Integer) As String
-        Return fncName_Get("SIIRE", intCd)
+        Return gFrmMs_Get.fncName_Get("SIIRE", intCd)
     End Function
 
     Public Function fncMAKER_Nm_Get(ByVal intCd As Integer) As String
-        Return fncName_Get("MAKER", intCd)
+        Return gFrmMs_Get.fncName_Get("MAKER", intCd)
     End Function
 
     Public Function fncBUMON_Nm_Get(ByVal intCd As Integer) As String
-        Return fncName_Get("BUMON", intCd)
+        Return gobjBumon.fncName_Get("BUMON", intCd)
     End Function
 
     ''' <summary>
     ''' Loads the other names (season 3, size 6, colour 8) of the company into gdtbSNAME_NM.
     ''' </summary>
     Public Sub subGetSnameNM()
-        Dim cmd As New OracleCommand("SELECT MAIN, SUB, NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN IN (3, 6, 8)", gobjCommDB.mcnnMate)
-        cmd.Parameters.AddWithValue("KAISYA", gintIni会社)
-        gdtbSNAME_NM = New DataTable
-        Call New OracleDataAdapter(cmd).Fill(gdtbSNAME_NM)
+        gdtbSNAME_NM = gobjSNAME.fncSelect("SELECT MAIN, SUB, NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN IN (3, 6, 8)", "KAISYA", gintIni会社)
     End Sub
 
     ''' <summary>

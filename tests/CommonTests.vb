@@ -64,6 +64,7 @@ Public Class CommonTests
         OpenCommDB()
         Sql("INSERT INTO TENPO VALUES (1, 3, '本店'), (2, 3, '他社店')")
         Sql("INSERT INTO SYOHN VALUES (1, 0, 49001, '共通品'), (1, 3, 49002, '店別品')")
+        gobjTenpo = New clsMaster With {.mcnnMate = gobjCommDB.mcnnMate}
         Assert.AreEqual("本店", FncTenpo_Nm_Get(3))
         Assert.AreEqual("", FncTenpo_Nm_Get(4))
         gobjSyohn = New clsSyohn With {.mcnnMate = gobjCommDB.mcnnMate}
