@@ -477,7 +477,6 @@ Public Class RptSK0305_Out
             Fields("ZEI").Value = "非"
         End If
 
-        Fields("SEQ").Value = Format(Row_M("SEQ"), "##0")
 
         ' Margin rate = (retail - cost) / retail. Example: UKINN 1000 and DKINN 700 give 300 /
         ' 1000 = 0.3, and the % in the format multiplies by 100 to print "30.00%".
