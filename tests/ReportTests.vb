@@ -135,6 +135,9 @@ Public Class ReportTests
         gobjCommDB = New clsCommDB With {.mcnnMate = New OracleConnection(CONNECT), .mintPrintSEQ_999 = 123}
         gobjCommDB.mcnnMate.Open()
         gobjSyohn = New clsSyohn With {.mcnnMate = gobjCommDB.mcnnMate}
+        gobjTenpo = New clsMaster With {.mcnnMate = gobjCommDB.mcnnMate}
+        gobjBumon = gobjTenpo
+        gFrmMs_Get = gobjTenpo
         gcntFP = New CntFP
         gFrmプリント範囲 = New Frmプリント範囲
         gFrmプリント範囲.gudt項目Data = New udt項目Data(23) {}
