@@ -50,7 +50,7 @@ Public Class Frmプリント範囲
     Public Sub subFkey_Function()
     End Sub
     Public Sub subFkey_Go(ByVal intKey As Integer)
-        If intKey = 1 Then RaiseEvent Frmプリント範囲_Out(1)
+        RaiseEvent Frmプリント範囲_Out(intKey)
     End Sub
 End Class
 

@@ -1390,12 +1390,11 @@ Public Class mFrmSK0305
             strWork = strWork + .mstrHeaderNm26 + ","
             strWork = strWork + .mstrHeaderNm27 + ","
             strWork = strWork + .mstrHeaderNm28 + ","
-            strWork = strWork + .mstrHeaderNm29 + ","
             ' The 帳合先 columns exist only when gintIniCYOUAI is 1, which is read from other-name
             ' entry 28 at load. Rows use the same test, so both places must change together.
             If gintIniCYOUAI = 1 Then
+                strWork = strWork + .mstrHeaderNm29 + ","
                 strWork = strWork + .mstrHeaderNm30 + ","
-                strWork = strWork + .mstrHeaderNm31 + ","
             End If
         End With
 
@@ -2009,7 +2008,7 @@ Public Class mFrmSK0305
 
 
             lngFrom = CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", ""))
-            If gudt項目Data(ConKey03).mintToTxtFlag = 1 Then
+            If gudt項目Data(ConKey20).mintToTxtFlag = 1 Then
                 lngTo = CLng(Replace(gFrmプリント範囲.txt年月日To.Text, "/", ""))
             End If
 
