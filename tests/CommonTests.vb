@@ -12,7 +12,7 @@ Public Class CommonTests
                        gFrmプリント範囲.glngIni担当者 = 12
                    End Sub)
         Dim doc As New Xml.XmlDocument
-        doc.Load(New StreamReader(IniFile, Text.Encoding.GetEncoding("Shift_JIS")))
+        doc.Load(IniFile)
         Assert.AreEqual("00012", doc.DocumentElement("Xml担当者").InnerText)
     End Sub
 End Class
