@@ -34,7 +34,7 @@ Public Class FetchTests
             .txt担当者From.Text = "0" : .txt担当者To.Text = "9999999999999"
             .txt委託From.Text = "1" : .txt委託To.Text = "12"
             .txtレポートFrom.Text = "0" : .txtレポートTo.Text = "99999999"
-            .txt年月日From.Text = "0" : .txt年月日To.Text = "99999999"
+            .txt年月日From.Text = "0000/00/00" : .txt年月日To.Text = "9999/99/99"
         End With
     End Sub
 

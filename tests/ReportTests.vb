@@ -28,7 +28,7 @@ Public Class ReportTests
                       strText = String.Join(vbLf, vw.Document.Pages)
                       frm.Close()
                   End Sub
-        RunProgram(Sub() gFrmプリント範囲.subFkey_Go(5))
+        RunProgram(Sub() subGo(5))
         subAssertReport(strText, intSeq)
     End Sub
 
@@ -39,7 +39,7 @@ Public Class ReportTests
         File.Delete(strFile)
         RunProgram(Sub()
                        subWatch(gFrmプリント範囲.CntFP, lstMsg)
-                       gFrmプリント範囲.subFkey_Go(6)
+                       subGo(6)
                    End Sub)
         StringAssert.StartsWith("プリンター: ", File.ReadAllText(strFile))
         subAssertReport(File.ReadAllText(strFile), intSeq)
@@ -51,7 +51,7 @@ Public Class ReportTests
         Dim strFile As String = Path.Combine(Path.GetTempPath, "sk0305-f7.pdf")
         Dim intSeq As Integer = fncPrintSeq() + 1
         File.Delete(strFile)
-        RunProgram(Sub() gFrmプリント範囲.subFkey_Go(7), New TestCommDB With {.mstrAnswer = strFile})
+        RunProgram(Sub() subGo(7), New TestCommDB With {.mstrAnswer = strFile})
         Dim prc As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         subAssertReport(prc.StandardOutput.ReadToEnd, intSeq)
     End Sub
@@ -61,7 +61,7 @@ Public Class ReportTests
         Dim intSeq As Integer = fncPrintSeq()
         File.Delete(strFile)
         RunProgram(Sub()
-                       gFrmプリント範囲.subFkey_Go(7)
+                       subGo(7)
                        Assert.AreEqual(fncMsg(22), gFrmプリント範囲.CntFP.mcntFPstrMsg)
                    End Sub, New TestCommDB With {.mstrAnswer = Nothing})
         Assert.IsFalse(File.Exists(strFile))
@@ -128,6 +128,13 @@ Public Class ReportTests
         StringAssert.IsMatch("(?m)^印字日時 : .* 1 頁$", strText)
         StringAssert.DoesNotContain("頁中", strText)
         StringAssert.Contains("店舗コード: 1 から 2" & vbLf & "仕入先: 100" & vbLf & "期間指定  週", strText)
+    End Sub
+
+    ''' <summary>Puts the lines' 処理日 (December 2026) in the range and presses the key.</summary>
+    Private Sub subGo(ByVal intKey As Integer)
+        gFrmプリント範囲.txt日付From.Text = "2026/12/01"
+        gFrmプリント範囲.txt日付To.Text = "2026/12/31"
+        gFrmプリント範囲.subFkey_Go(intKey)
     End Sub
 
     ''' <summary>The globals the report reads, as the program sets them, for a run straight on the tables.</summary>

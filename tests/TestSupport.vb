@@ -54,8 +54,12 @@ Public Module TestSupport
         End Get
     End Property
 
-    ''' <summary>Writes the shipped settings file, pointed at the test database, with changes (element, value).</summary>
+    ''' <summary>
+    ''' Writes the shipped settings file, pointed at the test database, with changes (element,
+    ''' value), and removes the screen definition so that the next start writes the default.
+    ''' </summary>
     Public Sub WriteIni(ByVal ParamArray changes() As String)
+        File.Delete(Path.Combine(Application.StartupPath, "INI", "SK0305_仕入モニターエラー.xml"))
         Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
         Dim doc As New Xml.XmlDocument
         Using r As New StreamReader(Path.Combine(Application.StartupPath, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), enc)
