@@ -1,4 +1,3 @@
-Imports System.Reflection
 
 ' Runs the tests of this assembly on the main thread (the program's forms need it under Mono), so
 ' this exe is also the entry assembly and the program's start-up folder is the test folder. Takes

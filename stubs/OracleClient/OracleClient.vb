@@ -2,7 +2,6 @@
 ' these classes hand every call on to Npgsql against a local PostgreSQL database. Only the members
 ' the program calls are here. The Oracle-style connection string "Data Source=host[:port]/database;
 ' User Id=user;Password=pass" is turned into Npgsql's form.
-Imports Npgsql
 
 Namespace System.Data.OracleClient
 
