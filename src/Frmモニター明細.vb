@@ -113,20 +113,22 @@ Public Class Frmモニター明細
     Private Sub subデータ取得()
         If gblnGeT明細 Then
             Dim strOrder As String = String.Concat(Enumerable.Range(0, mstrCol基本.Length).Where(Function(n) gPara基本(n).intOrderBy > 0).OrderBy(Function(n) gPara基本(n).intOrderBy).Select(Function(n) mstrCol基本(n) & ", "))
-            gintRowCoM = fncFill(gdtbOutTableM, True, " AND DELDATE IN (0, :DELDATE) ORDER BY " & strOrder & "SEQ, GYO", "DELDATE", If(gblnSIIRE_ERR, 99999999, 0))
+            gdtbOutTableM = fncFill(True, " AND DELDATE IN (0, :DELDATE) ORDER BY " & strOrder & "SEQ, GYO", "DELDATE", If(gblnSIIRE_ERR, 99999999, 0))
+            gintRowCoM = gdtbOutTableM.Rows.Count
         End If
         If gblnGet合計 Then
-            gintRowCoT = fncFill(gdtbOutTableT, False, "")
+            gdtbOutTableT = fncFill(False, "")
+            gintRowCoT = gdtbOutTableT.Rows.Count
             gdtbOutTableT.PrimaryKey = Split("KAISYA,S_DATE,TENPO,KUBN,SIIRE,SEQ,DDATE,DENP", ",").Select(Function(s) gdtbOutTableT.Columns(s)).ToArray
         End If
     End Sub
 
     ''' <summary>
-    ''' Fills dtb from SIIREMON_M (blnM) or SIIREMON_T: the chosen columns of the company, each free
+    ''' Reads SIIREMON_M (blnM) or SIIREMON_T: the chosen columns of the company, each free
     ''' selection (IN) or range (BETWEEN) on a column the table has, then strTail with its parameters
-    ''' (name, value pairs). Returns the row count.
+    ''' (name, value pairs).
     ''' </summary>
-    Private Function fncFill(ByVal dtb As DataTable, ByVal blnM As Boolean, ByVal strTail As String, ByVal ParamArray objPara() As Object) As Integer
+    Private Function fncFill(ByVal blnM As Boolean, ByVal strTail As String, ByVal ParamArray objPara() As Object) As DataTable
         Dim strCol() As String = If(blnM, mstrColM, mstrColT)
         Dim udt取得() As udtPara取得 = If(blnM, gPara取得M, gPara取得T)
         Dim strSQL As String = "SELECT " & String.Join(", ", strCol.Where(Function(s, n) s <> "" AndAlso udt取得(n).blnGetFlag)) & " FROM SIIREMON_" & If(blnM, "M", "T") & " WHERE KAISYA = :KAISYA"
@@ -158,10 +160,6 @@ Public Class Frmモニター明細
             End If
         Next
         lstPara.AddRange(objPara)
-        Dim cmd As New OracleCommand(strSQL & strTail, gcnnMate)
-        For intI As Integer = 0 To lstPara.Count - 1 Step 2
-            cmd.Parameters.AddWithValue(CStr(lstPara(intI)), lstPara(intI + 1))
-        Next
-        Return New OracleDataAdapter(cmd).Fill(dtb)
+        Return gfncSelect(gcnnMate, strSQL & strTail, lstPara.ToArray)
     End Function
 End Class

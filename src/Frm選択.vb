@@ -40,10 +40,7 @@ Public MustInherit Class Frm選択
     ''' state) and hands them on through subSET.
     ''' </summary>
     Public Sub subList_Read(ByVal cnn As OracleConnection)
-        Dim dtb As New DataTable
-        Dim cmd As New OracleCommand(mstrSQL, cnn)
-        cmd.Parameters.AddWithValue("KAISYA", gintIni会社)
-        Call New OracleDataAdapter(cmd).Fill(dtb)
+        Dim dtb As DataTable = gfncSelect(cnn, mstrSQL, "KAISYA", gintIni会社)
         ReDim mintCd(dtb.Rows.Count - 1), mblnSEL(dtb.Rows.Count - 1)
         lst選択.Items.Clear()
         For intI As Integer = 0 To dtb.Rows.Count - 1

@@ -106,9 +106,7 @@ Public Class clsCommDB
     ''' Date (yyyymmdd) and time (hhmmss) from the database clock.
     ''' </summary>
     Public Sub pfcGetSysdate()
-        Dim dtb As New DataTable
-        Dim cmd As New OracleCommand("SELECT TO_CHAR(CURRENT_TIMESTAMP, 'YYYYMMDD') AS SDATE, TO_CHAR(CURRENT_TIMESTAMP, 'HH24MISS') AS STIME FROM DUAL", mcnnMate)
-        Call New OracleDataAdapter(cmd).Fill(dtb)
+        Dim dtb As DataTable = gfncSelect(mcnnMate, "SELECT TO_CHAR(CURRENT_TIMESTAMP, 'YYYYMMDD') AS SDATE, TO_CHAR(CURRENT_TIMESTAMP, 'HH24MISS') AS STIME FROM DUAL")
         mintSYSDATE = CInt(dtb.Rows(0)("SDATE"))
         mintSYSDATE_Time = CInt(dtb.Rows(0)("STIME"))
     End Sub
@@ -117,11 +115,7 @@ Public Class clsCommDB
     ''' Reads messages intFrom..intTo into mstrMsg_1, one line each; False when none is found.
     ''' </summary>
     Public Function FncGET_MSG(ByVal intFrom As Integer, ByVal intTo As Integer) As Boolean
-        Dim dtb As New DataTable
-        Dim cmd As New OracleCommand("SELECT MSG FROM MESSAGE WHERE NO BETWEEN :MSGFROM AND :MSGTO ORDER BY NO", mcnnMate)
-        cmd.Parameters.AddWithValue("MSGFROM", intFrom)
-        cmd.Parameters.AddWithValue("MSGTO", intTo)
-        Call New OracleDataAdapter(cmd).Fill(dtb)
+        Dim dtb As DataTable = gfncSelect(mcnnMate, "SELECT MSG FROM MESSAGE WHERE NO BETWEEN :MSGFROM AND :MSGTO ORDER BY NO", "MSGFROM", intFrom, "MSGTO", intTo)
         mstrMsg_1 = ""
         For Each dtr As DataRow In dtb.Rows
             If mstrMsg_1 <> "" Then mstrMsg_1 += vbNewLine

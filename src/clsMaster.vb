@@ -9,23 +9,10 @@ Public Class clsMaster
     Public mobjcommDB As clsCommDB
 
     ''' <summary>
-    ''' Runs a SELECT with its parameters (name, value pairs) and returns the rows.
-    ''' </summary>
-    Public Function fncSelect(ByVal strSQL As String, ByVal ParamArray objPara() As Object) As DataTable
-        Dim dtb As New DataTable
-        Dim cmd As New OracleCommand(strSQL, mcnnMate)
-        For intI As Integer = 0 To objPara.Length - 1 Step 2
-            cmd.Parameters.AddWithValue(CStr(objPara(intI)), objPara(intI + 1))
-        Next
-        Call New OracleDataAdapter(cmd).Fill(dtb)
-        Return dtb
-    End Function
-
-    ''' <summary>
     ''' Name of a code in a master table of the company; "" when there is none.
     ''' </summary>
     Public Function fncName_Get(ByVal strTable As String, ByVal lngCd As Long) As String
-        Dim dtb As DataTable = fncSelect("SELECT NM FROM " & strTable & " WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", gintIni会社, "CD", lngCd)
+        Dim dtb As DataTable = gfncSelect(mcnnMate, "SELECT NM FROM " & strTable & " WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", gintIni会社, "CD", lngCd)
         If dtb.Rows.Count = 0 Then
             Return ""
         End If
@@ -65,7 +52,7 @@ Public Class clsSystm
     ''' Reads the system row of mudtSYSTM(0).mintKAISYA; False when there is none.
     ''' </summary>
     Public Function fncシステム_get() As Boolean
-        Dim dtb As DataTable = fncSelect("SELECT HAJIME, SIME, ADDR1, ADDR2, NM, TEL FROM SYSTM WHERE KAISYA = :KAISYA", "KAISYA", mudtSYSTM(0).mintKAISYA)
+        Dim dtb As DataTable = gfncSelect(mcnnMate, "SELECT HAJIME, SIME, ADDR1, ADDR2, NM, TEL FROM SYSTM WHERE KAISYA = :KAISYA", "KAISYA", mudtSYSTM(0).mintKAISYA)
         If dtb.Rows.Count = 0 Then
             Return False
         End If
@@ -102,7 +89,7 @@ Public Class clsSNAME
     ''' </summary>
     Public Function fncその他名_get() As Boolean
         With mudtSNAME(0)
-            Dim dtb As DataTable = fncSelect("SELECT VALUE1, NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", "KAISYA", .mintKAISYA, "MAIN", .mintMAIN, "SUB", .mlngSUB)
+            Dim dtb As DataTable = gfncSelect(mcnnMate, "SELECT VALUE1, NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", "KAISYA", .mintKAISYA, "MAIN", .mintMAIN, "SUB", .mlngSUB)
             If dtb.Rows.Count = 0 Then
                 Return False
             End If
@@ -135,7 +122,7 @@ Public Class clsSyohn
     Public Function fnc商品_get() As Boolean
         With mudtSYOHN(0)
             Dim intTenpo As Integer = If(mintSyohnTenpoLock = 1, .mintTENPO, 0)
-            Dim dtb As DataTable = fncSelect("SELECT NM FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD", "KAISYA", .mintKAISYA, "TENPO", intTenpo, "CD", .mlngCD)
+            Dim dtb As DataTable = gfncSelect(mcnnMate, "SELECT NM FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD", "KAISYA", .mintKAISYA, "TENPO", intTenpo, "CD", .mlngCD)
             If dtb.Rows.Count = 0 Then
                 Return False
             End If

@@ -50,9 +50,6 @@ Public Class mFrmRptPrint
         cmd.Parameters.AddWithValue("PGMID", gstrPGMID)
         cmd.ExecuteNonQuery()
 
-        cmd = New OracleCommand("SELECT SEQ FROM PRINTSEQ WHERE KAISYA = :KAISYA AND PGMID = :PGMID", gobjCommDB.mcnnMate)
-        cmd.Parameters.AddWithValue("KAISYA", gintIni会社)
-        cmd.Parameters.AddWithValue("PGMID", gstrPGMID)
-        gobjCommDB.mintPrintSEQ_999 = CInt(cmd.ExecuteScalar())
+        gobjCommDB.mintPrintSEQ_999 = CInt(gfncSelect(gobjCommDB.mcnnMate, "SELECT SEQ FROM PRINTSEQ WHERE KAISYA = :KAISYA AND PGMID = :PGMID", "KAISYA", gintIni会社, "PGMID", gstrPGMID).Rows(0)("SEQ"))
     End Sub
 End Class

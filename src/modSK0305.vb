@@ -205,6 +205,19 @@ Public Module modSK0305
 #End Region
 
 #Region " 名称取得 "
+    ''' <summary>
+    ''' Runs a SELECT on cnn with its parameters (name, value pairs) and returns the rows.
+    ''' </summary>
+    Public Function gfncSelect(ByVal cnn As OracleConnection, ByVal strSQL As String, ByVal ParamArray objPara() As Object) As DataTable
+        Dim dtb As New DataTable
+        Dim cmd As New OracleCommand(strSQL, cnn)
+        For intI As Integer = 0 To objPara.Length - 1 Step 2
+            cmd.Parameters.AddWithValue(CStr(objPara(intI)), objPara(intI + 1))
+        Next
+        Call New OracleDataAdapter(cmd).Fill(dtb)
+        Return dtb
+    End Function
+
     Public Function FncTenpo_Nm_Get(ByVal intCd As Integer) As String
         Return gobjTenpo.fncName_Get("TENPO", intCd)
     End Function
@@ -226,7 +239,7 @@ Public Module modSK0305
     ''' Loads the other names (season 3, size 6, colour 8) of the company into gdtbSNAME_NM.
     ''' </summary>
     Public Sub subGetSnameNM()
-        gdtbSNAME_NM = gobjSNAME.fncSelect("SELECT MAIN, SUB, NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN IN (3, 6, 8)", "KAISYA", gintIni会社)
+        gdtbSNAME_NM = gfncSelect(gobjSNAME.mcnnMate, "SELECT MAIN, SUB, NM FROM SNAME WHERE KAISYA = :KAISYA AND MAIN IN (3, 6, 8)", "KAISYA", gintIni会社)
     End Sub
 
     ''' <summary>

@@ -12,13 +12,7 @@ Public Module TestSupport
     Public Function Sql(ByVal strSQL As String, ByVal ParamArray para() As Object) As DataTable
         Using cnn As New OracleConnection(CONNECT)
             cnn.Open()
-            Dim cmd As New OracleCommand(strSQL, cnn)
-            For i As Integer = 0 To para.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(CStr(para(i)), para(i + 1))
-            Next
-            Dim dtb As New DataTable
-            Call New OracleDataAdapter(cmd).Fill(dtb)
-            Return dtb
+            Return gfncSelect(cnn, strSQL, para)
         End Using
     End Function
 

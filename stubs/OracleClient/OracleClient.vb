@@ -65,7 +65,6 @@ Namespace System.Data.OracleClient
     End Class
 
     Public Class OracleCommand
-        Implements IDisposable
 
         Friend mcmd As New NpgsqlCommand()
 
@@ -84,13 +83,6 @@ Namespace System.Data.OracleClient
             Return mcmd.ExecuteNonQuery()
         End Function
 
-        Public Function ExecuteScalar() As Object
-            Return mcmd.ExecuteScalar()
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            mcmd.Dispose()
-        End Sub
     End Class
 
     Public Class OracleDataAdapter
