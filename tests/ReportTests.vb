@@ -52,8 +52,26 @@ Public Class ReportTests
         Dim intSeq As Integer = fncPrintSeq() + 1
         File.Delete(strFile)
         RunProgram(Sub() subGo(7), New TestCommDB With {.mstrAnswer = strFile})
-        Dim prc As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        subAssertReport(prc.StandardOutput.ReadToEnd, intSeq)
+        subAssertReport(fncRun("pdftotext", "-layout """ & strFile & """ -"), intSeq)
+    End Sub
+
+    ''' <summary>A range that holds only a live line still puts out the one page with its header.</summary>
+    <Test> Public Sub F7WithOnlyALiveLineWritesTheHeaderPage()
+        Dim strFile As String = Path.Combine(Path.GetTempPath, "sk0305-f7-empty.pdf")
+        Dim intSeq As Integer = fncPrintSeq() + 1
+        File.Delete(strFile)
+        RunProgram(Sub()
+                       gFrmプリント範囲.txtレポートFrom.Text = "1003"
+                       gFrmプリント範囲.txtレポートTo.Text = "1003"
+                       subGo(7)
+                       Assert.IsTrue(gFrmプリント範囲.Visible)
+                   End Sub, New TestCommDB With {.mstrAnswer = strFile})
+        StringAssert.IsMatch("(?m)^Pages: +1$", fncRun("pdfinfo", """" & strFile & """"))
+        Dim strText As String = Text.RegularExpressions.Regex.Replace(fncRun("pdftotext", "-layout """ & strFile & """ -"), "[ \t]+", "")
+        For Each strPart As String In {"仕入モニターエラー", "プログラムID:SK0305", "印字No:" & intSeq}
+            StringAssert.Contains(strPart, strText)
+        Next
+        StringAssert.DoesNotContain("1003", strText)
     End Sub
 
     <Test> Public Sub F7CancelledWritesNothing()
@@ -179,6 +197,11 @@ Public Class ReportTests
             StringAssert.Contains(strPart, strText)
         Next
     End Sub
+
+    ''' <summary>Runs a command (pdftotext, pdfinfo) and returns what it prints.</summary>
+    Private Function fncRun(ByVal strCmd As String, ByVal strArgs As String) As String
+        Return Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(strCmd, strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd
+    End Function
 
     Private Function fncPrintSeq() As Integer
         Return CInt(Sql("SELECT SEQ FROM PRINTSEQ WHERE KAISYA = 1 AND PGMID = 'SK0305'").Rows(0)(0))

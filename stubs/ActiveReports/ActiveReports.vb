@@ -215,7 +215,8 @@ Namespace DataDynamics.ActiveReports
         ''' Runs the report into Document: DataInitialize, then FetchData until EOF. Before each
         ''' record the groups whose field changed are closed with their footers (a change in an outer
         ''' group closes the inner ones too) and opened again with their headers, which also starts
-        ''' their sums; then the record's detail is printed and added to every sum.
+        ''' their sums; then the record's detail is printed and added to every sum. A run with no
+        ''' record still makes its one page, with the page header and footer.
         ''' </summary>
         Public Sub Run()
             Dim lstH As List(Of Section) = Sections.Where(Function(s) TypeOf s Is GroupHeader).ToList
@@ -256,7 +257,9 @@ Namespace DataDynamics.ActiveReports
                 subPrint(Sections.OfType(Of Detail).First, dicCur)
                 dicPrev = dicCur
             Loop
-            If mpage IsNot Nothing Then subPageEnd(dicPrev)
+            If dicPrev Is Nothing Then dicPrev = Fields.fncValues
+            If mpage Is Nothing Then subPageNew(dicPrev)
+            subPageEnd(dicPrev)
             For Each it In mlstTotal
                 it.Text = CStr(mdoc.Pages.Count)
             Next
@@ -279,10 +282,7 @@ Namespace DataDynamics.ActiveReports
             If Not sec.Visible Then Return
             If sec IsNot mph AndAlso sec IsNot mpf AndAlso (mpage Is Nothing OrElse msngY + sec.Height > msngH - msngM - mpf.Height) Then
                 If mpage IsNot Nothing Then subPageEnd(dic)
-                mpage = New Global.DataDynamics.ActiveReports.Document.Page With {.Width = msngW, .Height = msngH}
-                mdoc.Pages.Add(mpage)
-                msngY = msngM
-                subPrint(mph, dic)
+                subPageNew(dic)
             End If
             sec.subBeforePrint()
             If sec.BackColor <> Color.Empty Then
@@ -303,6 +303,14 @@ Namespace DataDynamics.ActiveReports
                 mpage.Items.Add(it)
             Next
             msngY += sec.Height
+        End Sub
+
+        ''' <summary>Starts a new page with the page header at its top.</summary>
+        Private Sub subPageNew(ByVal dic As Dictionary(Of String, Object))
+            mpage = New Global.DataDynamics.ActiveReports.Document.Page With {.Width = msngW, .Height = msngH}
+            mdoc.Pages.Add(mpage)
+            msngY = msngM
+            subPrint(mph, dic)
         End Sub
 
         ''' <summary>Ends the page with the page footer at its bottom.</summary>
