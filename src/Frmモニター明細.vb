@@ -102,7 +102,8 @@ Public Class Frmモニター明細
         mtmrGo.Stop()
         Refresh()
         subデータ取得()
-        Close()
+        ' Ends the modal loop; Mono ignores Close while another modal form is still the active one.
+        DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>
