@@ -71,7 +71,7 @@ Public Class ReportTests
         For Each strPart As String In {"仕入モニターエラー", "プログラムID:SK0305", "印字No:" & intSeq}
             StringAssert.Contains(strPart, strText)
         Next
-        StringAssert.DoesNotContain("1003", strText)
+        StringAssert.DoesNotContain("ボールペン黒", strText)
     End Sub
 
     <Test> Public Sub F7CancelledWritesNothing()
