@@ -1671,7 +1671,7 @@ Public Class mFrmSK0305
                         If Fncデータ取得実行() Then
                             gintPrintType = 1 'プレビュー
                             gFrmPrint.ShowDialog()
-                            gFrmPrint = Nothing
+                            gFrmPrint.Dispose()
                         End If
                     End If
                 ' gintPrintType tells the print form the mode: 1 preview, 2 print at once, 3 PDF.
@@ -1689,7 +1689,7 @@ Public Class mFrmSK0305
                             gFrmプリント範囲.CntFP.Refresh()
                             gFrmPrint.ShowDialog()
 
-                            gFrmPrint = Nothing
+                            gFrmPrint.Dispose()
                             With gobjCommDB
                                 If .FncGET_MSG(25, 25) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -1717,7 +1717,7 @@ Public Class mFrmSK0305
                             If intReturn = 0 Then
                                 gintPrintType = 3 'PDF
                                 gFrmPrint.ShowDialog()
-                                gFrmPrint = Nothing
+                                gFrmPrint.Dispose()
                             End If
 
                         Else
@@ -1992,7 +1992,7 @@ Public Class mFrmSK0305
 
             '49)  レポートの範囲
             If gudt項目Data(ConKey14).mintFlag = 1 Then
-                If CLng(gFrmプリント範囲.txtレポートFrom.Text) = 0 And CLng(gFrmプリント範囲.txtレポートTo.Text) >= 9999 Then
+                If CLng(gFrmプリント範囲.txtレポートFrom.Text) = 0 And CLng(gFrmプリント範囲.txtレポートTo.Text) >= 9999999 Then
 
                 Else
                     .gPara基本(ConKey20).blnWhereFlag = True
@@ -2359,7 +2359,7 @@ Public Class mFrmSK0305
             ' M table.
             gDBTableT = .gdtbOutTableT
 
-            mdecRec_Cnt_M = CDec(.gintRowCoM)
+            mdecRec_Cnt_M = CDec(gDBTableM.Rows.Count)
             mdecRec_Cnt_T = CDec(.gintRowCoT)
 
             mdecRec_Cnt = CDec(.gintRowCoM + .gintRowCoT)
@@ -2367,8 +2367,8 @@ Public Class mFrmSK0305
         End With
         Me.Refresh()
 
-        ' Only the M row count decides whether there is anything to output. Rows in the T table
-        ' alone still lead to the no-data message.
+        ' Only the count of M rows left after the DELDATE filter decides whether there is anything
+        ' to output. Rows in the T table alone still lead to the no-data message.
         If mdecRec_Cnt_M > 0 Then
         Else
             Call SubNo_Data()

@@ -98,6 +98,14 @@ Public Class FetchTests
         Assert.IsEmpty(gMsgBoxes)
     End Sub
 
+    <Test> Public Sub SlipNumberRangeFromZeroKeepsItsUpperBound()
+        AddLine("DENP", 1, "SEQ", 1)
+        AddLine("DENP", 60000, "SEQ", 2)
+        Dim strLine() As String = fncF8(mstrCsv, Sub() gFrmプリント範囲.txtレポートTo.Text = "50000")
+        Assert.AreEqual(4, strLine.Length)
+        Assert.AreEqual("1", strLine(3).Split(","c)(7))
+    End Sub
+
     <Test> Public Sub SlipDateRangeReadsItsOwnToBox()
         ' 処理日 without a To box (one day), 伝票日付 with one.
         If Not File.Exists(mstrDef) Then RunProgram(Sub() Return)

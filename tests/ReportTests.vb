@@ -55,10 +55,9 @@ Public Class ReportTests
         subAssertReport(fncRun("pdftotext", "-layout """ & strFile & """ -"), intSeq)
     End Sub
 
-    ''' <summary>A range that holds only a live line still puts out the one page with its header.</summary>
-    <Test> Public Sub F7WithOnlyALiveLineWritesTheHeaderPage()
+    ''' <summary>A range that holds only a live line is no data: the message, and no file.</summary>
+    <Test> Public Sub F7WithOnlyALiveLineSaysNoData()
         Dim strFile As String = Path.Combine(Path.GetTempPath, "sk0305-f7-empty.pdf")
-        Dim intSeq As Integer = fncPrintSeq() + 1
         File.Delete(strFile)
         RunProgram(Sub()
                        gFrmプリント範囲.txtレポートFrom.Text = "1003"
@@ -66,12 +65,8 @@ Public Class ReportTests
                        subGo(7)
                        Assert.IsTrue(gFrmプリント範囲.Visible)
                    End Sub, New TestCommDB With {.mstrAnswer = strFile})
-        StringAssert.IsMatch("(?m)^Pages: +1$", fncRun("pdfinfo", """" & strFile & """"))
-        Dim strText As String = Text.RegularExpressions.Regex.Replace(fncRun("pdftotext", "-layout """ & strFile & """ -"), "[ \t]+", "")
-        For Each strPart As String In {"仕入モニターエラー", "プログラムID:SK0305", "印字No:" & intSeq}
-            StringAssert.Contains(strPart, strText)
-        Next
-        StringAssert.DoesNotContain("ボールペン黒", strText)
+        Assert.AreEqual({fncMsg(15)}, gMsgBoxes.ToArray)
+        Assert.IsFalse(File.Exists(strFile))
     End Sub
 
     <Test> Public Sub F7CancelledWritesNothing()
