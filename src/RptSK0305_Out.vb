@@ -44,22 +44,22 @@ Public Class RptSK0305_Out
                             lblDDATE.Text & ")\(区分１：" & lblKUBNNM1.Text & ")(区分２：" & lblKUBNNM2.Text &
                            ")\(伝票番号：" & lblDENP.Text & ")")
 
-        ' i is reset to 1 at each slip header and store footer, so the first line of every slip is
-        ' White, the second WhiteSmoke, and so on alternately.
-        If i Mod 2 = 0 Then
+        ' mintLine is reset to 1 at each slip header and store footer, so the first line of every
+        ' slip is White, the second WhiteSmoke, and so on alternately.
+        If mintLine Mod 2 = 0 Then
             Me.Detail.BackColor = Color.WhiteSmoke
         Else
             Me.Detail.BackColor = Color.White
         End If
 
-        i = i + 1
+        mintLine = mintLine + 1
     End Sub
 
     ''' <summary>
     ''' Restarts line shading after each store total.
     ''' </summary>
     Private Sub GrpFTENPO_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFTENPO.Format
-        i = 1
+        mintLine = 1
     End Sub
 
     Private Sub GrpFDENP_BeforePrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFDENP.BeforePrint
@@ -69,7 +69,7 @@ Public Class RptSK0305_Out
     ''' Restarts line shading at each new slip.
     ''' </summary>
     Private Sub GrpHDENP_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpHDENP.Format
-        i = 1
+        mintLine = 1
     End Sub
 
 #Region " ActiveReports デザイナで生成されたコード "
@@ -81,18 +81,18 @@ Public Class RptSK0305_Out
         InitializeReport()
     End Sub
 
-    Private mintI As Integer = 0
+    Private mintRow As Integer = 0
     ''' <summary>
     ''' Line shading counter: odd values give White, even values WhiteSmoke.
     ''' </summary>
-    Private i As Integer = 1
+    Private mintLine As Integer = 1
     Private mintGyo As Integer
     Private mintDataMax As Integer
     ''' <summary>
     ''' Field initializers run when the report is constructed, so gDBTableM must already be filled
     ''' before New is called; rows added later are never fetched.
     ''' </summary>
-    Private mintDitailMax As Integer = gDBTableM.Rows.Count
+    Private mintDetailMax As Integer = gDBTableM.Rows.Count
     Private mintMaxPage As Integer
     Private mintPage As Integer
     Private mbln1LinePrint As Boolean
@@ -231,7 +231,7 @@ Public Class RptSK0305_Out
     Private lblUKINN As DataDynamics.ActiveReports.Label
     Private lblUKEIN As DataDynamics.ActiveReports.Label
     Private lblZEI As DataDynamics.ActiveReports.Label
-    Private lblSK0304_SEQ As DataDynamics.ActiveReports.Label
+    Private lblSK0305_SEQ As DataDynamics.ActiveReports.Label
     Private lblTENPO As DataDynamics.ActiveReports.Label
     Private lblBUMONNM As DataDynamics.ActiveReports.Label
     Private lblHINBAN_NM As DataDynamics.ActiveReports.Label
@@ -247,7 +247,7 @@ Public Class RptSK0305_Out
     Private lblSUM_T_UKEIN As DataDynamics.ActiveReports.TextBox
     Private Line2 As DataDynamics.ActiveReports.Line
 
-    Private Sub SK0304A_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
+    Private Sub RptSK0305_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DataInitialize
         ' With gintIniTotalPage = 1 the current-page box and its caption are hidden, Label6 moves
         ' left, and txtTotalPage sums over the whole report instead of resetting.
         If gintIniTotalPage = 1 Then
@@ -328,7 +328,7 @@ Public Class RptSK0305_Out
         Fields.Add("GTOTAL")
 
         ' Counters start over for each run of the report.
-        i = 1
+        mintLine = 1
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -342,23 +342,23 @@ Public Class RptSK0305_Out
         Fields("TITLE").Value = gHeaderTitle
 
         ' Progress maximum; FetchData moves the position to the number of rows fetched so far.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
     End Sub
 
-    Private Sub SK0304A_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptSK0305_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
         Dim intColumnCnt As Integer = gDBTableM.Columns.Count  'Ｍデータ・テーブル列数取得
         Dim intR As Integer = 0 '作業変数 
 
         'EOF True 時は、パラメータのdataArrays に値を設定しても無視される
-        If mintI > mintDitailMax - 1 Then
-            ' mintI is the zero-based index of the next row to fetch; once it reaches the row
+        If mintRow > mintDetailMax - 1 Then
+            ' mintRow is the zero-based index of the next row to fetch; once it reaches the row
             ' count the report ends, and an empty gDBTableM ends it at the first fetch.
             eArgs.EOF = True
             Exit Sub
         End If
 
-        Row_M = gDBTableM.Rows(mintI)
+        Row_M = gDBTableM.Rows(mintRow)
 
         ' The CYOUAI name uses the same lookup as the supplier name.
         Fields("CYOUAI").Value = Format(Row_M("CYOUAI"), "#####0")
@@ -491,10 +491,10 @@ Public Class RptSK0305_Out
         End If
 
         ' Advanced only after every field is set, so the next fetch reads the following row.
-        mintI = mintI + 1
+        mintRow = mintRow + 1
 
         ' Progress position; its maximum was set to the row count in DataInitialize.
-        gcntFP.mcntFPintPbar(1) = mintI
+        gcntFP.mcntFPintPbar(1) = mintRow
         gcntFP.cntsubFP_Disp(6)
         eArgs.EOF = False
 
@@ -625,7 +625,7 @@ Public Class RptSK0305_Out
         Me.lblUKINN = CType(Me.Detail.Controls(7), DataDynamics.ActiveReports.Label)
         Me.lblUKEIN = CType(Me.Detail.Controls(8), DataDynamics.ActiveReports.Label)
         Me.lblZEI = CType(Me.Detail.Controls(9), DataDynamics.ActiveReports.Label)
-        Me.lblSK0304_SEQ = CType(Me.Detail.Controls(10), DataDynamics.ActiveReports.Label)
+        Me.lblSK0305_SEQ = CType(Me.Detail.Controls(10), DataDynamics.ActiveReports.Label)
         Me.lblTENPO = CType(Me.Detail.Controls(11), DataDynamics.ActiveReports.Label)
         Me.lblBUMONNM = CType(Me.Detail.Controls(12), DataDynamics.ActiveReports.Label)
         Me.lblHINBAN_NM = CType(Me.Detail.Controls(13), DataDynamics.ActiveReports.Label)
@@ -659,7 +659,7 @@ Public Class RptSK0305_Out
         Dim strSort As String
 
         strSort = " POSY "
-        subdtbTilet_New_Set(dtbTemp) '検索タイトルテーブル作成
+        subdtbTitle_New_Set(dtbTemp) '検索タイトルテーブル作成
 
         ' Sub検索条件格納 raises this once for each row it adds, so it ends as the last row index, or -1
         ' when nothing was selected.
@@ -690,9 +690,7 @@ Public Class RptSK0305_Out
         '選択々データ設定
         Dim i As Integer
 
-        ' This local i shadows the class field i used for line shading, so the assignments here do
-        ' not touch the shading counter. Radio group 2 fills lbl11, group 1 fills lbl12 and group
-        ' 3 fills lbl13.
+        ' Radio group 2 fills lbl11, group 1 fills lbl12 and group 3 fills lbl13.
         i = 2
         ' Labels for unselected radio groups keep their layout visibility. A type outside 1 to 8
         ' shows the label without setting its text.
@@ -807,23 +805,20 @@ Public Class RptSK0305_Out
     ''' Adds the five columns to a new, empty table; calling it twice on the same table throws,
     ''' because the column names already exist.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String))
         dtbtitle.Columns.Add("POSY", GetType(Integer))
         dtbtitle.Columns.Add("FROM", GetType(String))
-        ' Declared as "To" but written as "TO" elsewhere. This works because DataColumnCollection
-        ' falls back to a case-insensitive name match, and that stops working if a second column
-        ' differing only in case is added.
-        dtbtitle.Columns.Add("To", GetType(String))
+        dtbtitle.Columns.Add("TO", GetType(String))
         dtbtitle.Columns.Add("TOFLAG", GetType(Integer))
         ' These defaults matter: rows that never set TO or TOFLAG come out as "" and 0, so
         ' CInt(TOFLAG) in Sub検索条件設定 never meets DBNull and the "to" part stays hidden.
         dtbtitle.Columns("NAME").DefaultValue = ""
         dtbtitle.Columns("POSY").DefaultValue = 0
         dtbtitle.Columns("FROM").DefaultValue = ""
-        dtbtitle.Columns("To").DefaultValue = ""
+        dtbtitle.Columns("TO").DefaultValue = ""
         dtbtitle.Columns("TOFLAG").DefaultValue = 0
 
     End Sub

@@ -460,10 +460,10 @@ Public Class mFrmSK0305
     Private Sub subCommand_処理()
 
         ' An empty first argument, or one Val cannot read as a number, gives processing type 0.
-        If gudtCommandData(1).mstrConnand = "" Then
+        If gudtCommandData(1).mstrCommand = "" Then
             gint処理タイプ = 0
         Else
-            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrConnand))
+            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrCommand))
         End If
 
     End Sub
@@ -992,15 +992,15 @@ Public Class mFrmSK0305
             Select Case intI
 
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
 
             End Select
 
@@ -1420,7 +1420,7 @@ Public Class mFrmSK0305
         Dim strKubn As String = ""
         Dim strItak As String = ""
         Dim strTax As String = ""
-        Dim decKOSU, decKINN As Decimal
+        Dim decUKINN, decKINN As Decimal
 
 
         intCoDBItem = gDBTableM.Columns.Count
@@ -1564,15 +1564,14 @@ Public Class mFrmSK0305
 
 
             ' Margin rate is (UKINN − DKINN) / UKINN × 100, printed with two decimals. For
-            ' example, UKINN 1000 and DKINN 700 give 300 / 1000 × 100 = "30.00". decKOSU holds
-            ' UKINN here, not a quantity.
+            ' example, UKINN 1000 and DKINN 700 give 300 / 1000 × 100 = "30.00".
             decKINN = CDec(myRow("UKINN")) - CDec(myRow("DKINN"))
-            decKOSU = CDec(myRow("UKINN"))
+            decUKINN = CDec(myRow("UKINN"))
             ' A zero or negative UKINN, or a DKINN larger than UKINN, prints "??????" instead of a
             ' rate. The positive-divisor test also keeps the division from ever running with zero.
             ' "And" evaluates both sides, but neither side can throw.
-            If 0 < decKOSU And 0 <= decKINN Then
-                strWork = strWork + Format(decKINN / decKOSU * 100, "###0.00") + ","
+            If 0 < decUKINN And 0 <= decKINN Then
+                strWork = strWork + Format(decKINN / decUKINN * 100, "###0.00") + ","
             Else
                 strWork = strWork + "??????,"
             End If
@@ -1640,8 +1639,8 @@ Public Class mFrmSK0305
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
-        Dim gFrmPrint As New mFrmRptPrint
-        Dim gFrm条件設定 As FrmSK0305_設定
+        Dim frmPrint As New mFrmRptPrint
+        Dim frm条件設定 As FrmSK0305_設定
         Dim intReturn As Integer
 
         '####有効な時に以下を記述########################################################
@@ -1656,9 +1655,9 @@ Public Class mFrmSK0305
             .CntFP.cntsubFP_Disp(5)
             Select Case e
                 Case 17
-                    gFrm条件設定 = New FrmSK0305_設定
-                    gFrm条件設定.ShowDialog()
-                    gFrm条件設定 = Nothing
+                    frm条件設定 = New FrmSK0305_設定
+                    frm条件設定.ShowDialog()
+                    frm条件設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
                 ' The range form's operator number is copied back so FormClosed saves it.
                 Case 1
@@ -1670,8 +1669,8 @@ Public Class mFrmSK0305
                     If fnc実行条件チェック() = True Then
                         If Fncデータ取得実行() Then
                             gintPrintType = 1 'プレビュー
-                            gFrmPrint.ShowDialog()
-                            gFrmPrint.Dispose()
+                            frmPrint.ShowDialog()
+                            frmPrint.Dispose()
                         End If
                     End If
                 ' gintPrintType tells the print form the mode: 1 preview, 2 print at once, 3 PDF.
@@ -1687,9 +1686,9 @@ Public Class mFrmSK0305
                             End With
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                             gFrmプリント範囲.CntFP.Refresh()
-                            gFrmPrint.ShowDialog()
+                            frmPrint.ShowDialog()
 
-                            gFrmPrint.Dispose()
+                            frmPrint.Dispose()
                             With gobjCommDB
                                 If .FncGET_MSG(25, 25) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -1716,8 +1715,8 @@ Public Class mFrmSK0305
                             ' The PDF pass runs only when the save dialog returned status 0.
                             If intReturn = 0 Then
                                 gintPrintType = 3 'PDF
-                                gFrmPrint.ShowDialog()
-                                gFrmPrint.Dispose()
+                                frmPrint.ShowDialog()
+                                frmPrint.Dispose()
                             End If
 
                         Else

@@ -120,7 +120,7 @@ Public Module modSK0305
 
     '起動パラメータ
     Public Structure udtCommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 #End Region
 
