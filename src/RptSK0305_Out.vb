@@ -317,7 +317,6 @@ Public Class RptSK0305_Out
         Fields.Add("UKINN")
         Fields.Add("UKEIN")
         Fields.Add("ZEI")
-        Fields.Add("SEQ")
         Fields.Add("ERR")
         Fields.Add("CYOUAI")
         Fields.Add("CYOUAINM")
@@ -347,9 +346,6 @@ Public Class RptSK0305_Out
     End Sub
 
     Private Sub RptSK0305_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
-        Dim intColumnCnt As Integer = gDBTableM.Columns.Count  'Ｍデータ・テーブル列数取得
-        Dim intR As Integer = 0 '作業変数 
-
         'EOF True 時は、パラメータのdataArrays に値を設定しても無視される
         If mintRow > mintDetailMax - 1 Then
             ' mintRow is the zero-based index of the next row to fetch; once it reaches the row

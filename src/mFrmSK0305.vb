@@ -106,11 +106,9 @@ Public Class mFrmSK0305
 
         gobjCommDB.mstrPATH = gstrAPL_PATH
 
-        ' End stops the process at once, so nothing after it in this routine runs.
         If gobjCommDB.pfc共通開始(Nothing) = False Then
             MsgBox("プログラム開始できませんでした。強制終了いたします。")
             End
-            Exit Sub
         End If
 
         ' A connection that is already open is reused and marked as not owned, so FormClosed
@@ -120,7 +118,6 @@ Public Class mFrmSK0305
             If gobjCommDB.pfcDBOpen() = False Then
                 MsgBox("データベースに接続できませんでした。強制終了いたします。")
                 End
-                Exit Sub
             End If
             mcnnMate = gobjCommDB.mcnnMate
             mblnDBOpen = True
@@ -822,12 +819,8 @@ Public Class mFrmSK0305
     ''' fields each (enabled flag, X, Y, caption). At least 39 parts are needed. CBool reads "1" as
     ''' True and "0" as False.
     ''' </summary>
-    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
+    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intA As Integer)
 
-        Dim intA As Integer
-
-
-        intA = intI
         gudtチェックボックス項目Data(intA).mintFlag = CInt(strData(1))
         gudtチェックボックス項目Data(intA).mstrGbxNm = strData(2)
         gudtチェックボックス項目Data(intA).mintLocationX = CInt(strData(3))
@@ -880,11 +873,8 @@ Public Class mFrmSK0305
     ''' Same 39-part layout as the check boxes. The leading full-width space in the radio strings
     ''' only touches index 0, which is not read.
     ''' </summary>
-    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
+    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intA As Integer)
 
-        Dim intA As Integer
-
-        intA = intI
         gudtラジオボックス項目Data(intA).mintFlag = CInt(strData(1))
         gudtラジオボックス項目Data(intA).mstrGbxNm = strData(2)
         gudtラジオボックス項目Data(intA).mintLocationX = CInt(strData(3))
@@ -940,11 +930,8 @@ Public Class mFrmSK0305
     ''' parts are needed. Padded numbers like "0001" convert to 1. Name and memo text keep their
     ''' padding.
     ''' </summary>
-    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
+    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intA As Integer)
 
-        Dim intA As Integer
-
-        intA = intI
         gudt項目Data(intA).mstrName = strData(1)
         gudt項目Data(intA).mintFlag = CInt(strData(2))
         gudt項目Data(intA).mintKey = CInt(strData(3))
@@ -966,7 +953,7 @@ Public Class mFrmSK0305
 
         ' The 品番 bounds are text, such as a run of "z", so they are stored as strings. Every other
         ' item's bounds must parse as Long.
-        If intI = ConKey16 Then
+        If intA = ConKey16 Then
             gudt項目Data(intA).mstrInitFrom = strData(13)
             gudt項目Data(intA).mstrInitTo = strData(14).Trim
         Else
@@ -1011,11 +998,8 @@ Public Class mFrmSK0305
     ''' Copies header names 1 to 32. Index 0 holds the line label and is skipped, so each header
     ''' string needs at least 33 parts.
     ''' </summary>
-    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
+    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intA As Integer)
 
-        Dim intA As Integer
-
-        intA = intI
         gudt帳票ヘッダー項目Data(intA).mstrHeaderNm1 = strData(1)
         gudt帳票ヘッダー項目Data(intA).mstrHeaderNm2 = strData(2)
         gudt帳票ヘッダー項目Data(intA).mstrHeaderNm3 = strData(3)
@@ -1339,8 +1323,6 @@ Public Class mFrmSK0305
     Private Function fncCSV_Write_Title() As Boolean
         Dim strWork As String
 
-        strWork = ""
-
         '項目行名称
 
         strWork = "店舗コード" + "," + "店舗名称" + ","
@@ -1413,24 +1395,20 @@ Public Class mFrmSK0305
 
     Private Function fncCSV_Write_Item() As Boolean
         Dim blnSub As Boolean
-        Dim intCoDBItem, intCoRecord, intI As Integer
+        Dim intCoRecord As Integer
         Dim strWork As String
 
-        Dim strTTIme As String = ""
         Dim strKubn As String = ""
         Dim strItak As String = ""
         Dim strTax As String = ""
         Dim decUKINN, decKINN As Decimal
 
 
-        intCoDBItem = gDBTableM.Columns.Count
         intCoRecord = 0
         ' The progress bar runs from 0 to the number of rows kept after the DELDATE filter.
         gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gDBTableM.Rows.Count
         gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intCoRecord
 
-        Dim bytKetaP7 As Decimal
-        Dim bytKetaP11 As Decimal
         ' The result stays True if every row is written, including an empty table, which leaves a
         ' file holding only the two header lines.
         fncCSV_Write_Item = True
@@ -1544,7 +1522,7 @@ Public Class mFrmSK0305
                 strWork = strWork + CStr(myRow("SSIZE")) + ","
             End If
 
-            strWork = strWork + gfncその他名取得(3, CLng(myRow("KISETU"))).ToString + ","
+            strWork = strWork + gfncその他名取得(3, CLng(myRow("KISETU"))) + ","
             strWork = strWork + myRow("BUMON").ToString + ","
             strWork = strWork + fncBUMON_Nm_Get(CInt(myRow("BUMON"))) + ","
             strWork = strWork + myRow("KOSU").ToString + ","
@@ -1720,9 +1698,7 @@ Public Class mFrmSK0305
                             End If
 
                         Else
-                            With gobjCommDB
-                                gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                             .CntFP.cntsubFP_Disp(5)
                         End If
 
@@ -1737,8 +1713,6 @@ Public Class mFrmSK0305
                     End If
             End Select
         End With
-
-        e = 0
 
     End Sub
     ''' <summary>
@@ -2358,10 +2332,10 @@ Public Class mFrmSK0305
             ' M table.
             gDBTableT = .gdtbOutTableT
 
-            mdecRec_Cnt_M = CDec(gDBTableM.Rows.Count)
-            mdecRec_Cnt_T = CDec(.gintRowCoT)
+            mdecRec_Cnt_M = gDBTableM.Rows.Count
+            mdecRec_Cnt_T = .gintRowCoT
 
-            mdecRec_Cnt = CDec(.gintRowCoM + .gintRowCoT)
+            mdecRec_Cnt = .gintRowCoM + .gintRowCoT
 
         End With
         Me.Refresh()
