@@ -829,10 +829,10 @@ Public Class RptSK0305_Out
             Dim intI As Integer
             Dim dtbRow As DataRow
 
-            For intI = 1 To 23
+            For intI = ConKey01 To ConKey23
 
                 Select Case intI
-                    Case 1
+                    Case ConKey01
                         ' The store row is added when the store range is selected or when a single
                         ' store is fixed (gintIni処理店舗 not 99999); with a fixed store only the from
                         ' value is printed.
@@ -861,7 +861,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 2
+                    Case ConKey02
                         ' Item 2 follows the visibility of the year-month label on the screen
                         ' rather than its flag.
                         If gFrmプリント範囲.lbl年月.Visible = True Then '選択の時
@@ -875,7 +875,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 3
+                    Case ConKey03
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -891,7 +891,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 4
+                    Case ConKey04
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -903,7 +903,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 5
+                    Case ConKey05
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -915,7 +915,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 6
+                    Case ConKey06
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -937,7 +937,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 7
+                    Case ConKey07
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -959,7 +959,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 8
+                    Case ConKey08
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -981,7 +981,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 9
+                    Case ConKey09
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -993,7 +993,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 10
+                    Case ConKey10
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1005,7 +1005,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 11
+                    Case ConKey11
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1017,7 +1017,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 12
+                    Case ConKey12
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1029,7 +1029,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 13
+                    Case ConKey13
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1041,7 +1041,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 14
+                    Case ConKey14
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1053,7 +1053,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 15
+                    Case ConKey15
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1065,7 +1065,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 16
+                    Case ConKey16
 
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
@@ -1078,7 +1078,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 17
+                    Case ConKey17
 
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
@@ -1091,7 +1091,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 18
+                    Case ConKey18
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1103,7 +1103,7 @@ Public Class RptSK0305_Out
                             dtbTitle.Rows.Add(dtbRow)
                         End If
 
-                    Case 19
+                    Case ConKey19
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1124,7 +1124,7 @@ Public Class RptSK0305_Out
                             dtbRow("TOFLAG") = 0
                             dtbTitle.Rows.Add(dtbRow)
                         End If
-                    Case 20
+                    Case ConKey20
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1135,7 +1135,7 @@ Public Class RptSK0305_Out
                             dtbRow("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow)
                         End If
-                    Case 21
+                    Case ConKey21
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1146,7 +1146,7 @@ Public Class RptSK0305_Out
                             dtbRow("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow)
                         End If
-                    Case 22
+                    Case ConKey22
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow
@@ -1157,7 +1157,7 @@ Public Class RptSK0305_Out
                             dtbRow("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow)
                         End If
-                    Case 23
+                    Case ConKey23
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ = intJ + 1
                             dtbRow = dtbTitle.NewRow

@@ -321,7 +321,7 @@ Public Class mFrmSK0305
             .gudt項目Data = gudt項目Data
 
             '画面タイトルを設定
-            gHeaderTitle = gudt項目Data(0).mstrMemo1.TrimEnd
+            gHeaderTitle = gudt項目Data(ConTitle).mstrMemo1.TrimEnd
             .Text = gstrPGMID + Replace(Replace(gHeaderTitle, "　", ""), " ", "")
             'コントロールヘッダパネルの表示
 
@@ -716,7 +716,7 @@ Public Class mFrmSK0305
     ''' </summary>
     Private Sub subXml_to_項目Data()
         Dim str各項目() As String
-        gudt項目Data(0).mintHome = 14
+        gudt項目Data(ConTitle).mintHome = 14
         str各項目 = Split(mXml画面定義.Xmlタイトル, ",")
         Call sub各項目定義変換処理(str各項目, ConTitle)
 
